@@ -1,0 +1,24 @@
+Public Class WebForm1
+    Inherits System.Web.UI.Page
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+    Protected WithEvents Label1 As System.Web.UI.WebControls.Label
+    Protected WithEvents Label2 As System.Web.UI.WebControls.Label
+    Protected WithEvents HyperLink1 As System.Web.UI.WebControls.HyperLink
+    Protected WithEvents HyperLink2 As System.Web.UI.WebControls.HyperLink
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+
+End Class
