@@ -20,7 +20,35 @@ Public Class othersStatus
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-
+        'Read cookie on client
+        Dim userSession As String
+        If Not IsNothing(Request.Cookies("UserSession")) Then
+            userSession = Request.Cookies("UserSession").Value
+        End If
+        'One row for each colleague's file, read the way myStatus reads its own
+        Dim table As String = "<table>"
+        Dim fileName As String
+        For Each fileName In Directory.GetFiles(Request.PhysicalApplicationPath + "\fileStore\", "*.xml")
+            If Path.GetFileNameWithoutExtension(fileName) <> userSession Then
+                Dim reader As XmlTextReader = New XmlTextReader(fileName)
+                reader.WhitespaceHandling = WhitespaceHandling.None
+                reader.XmlResolver = Nothing
+                Dim values As New Hashtable
+                While reader.Read()
+                    If reader.NodeType = XmlNodeType.Element And reader.Name <> "Status" Then
+                        values(reader.Name) = reader.ReadString()
+                    End If
+                End While
+                reader.Close()
+                table += "<tr>"
+                Dim elementName As String
+                For Each elementName In New String() {"TextBoxName", "DropDownListCurrently", "TextBoxBack", "TextBoxReach", "TextBoxEmergency", "LastUpdated"}
+                    table += "<td>" + Server.HtmlEncode(values(elementName)) + "</td>"
+                Next
+                table += "</tr>"
+            End If
+        Next
+        Label2.Text = table + "</table>"
     End Sub
 
 End Class
