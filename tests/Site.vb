@@ -24,7 +24,7 @@ Public Class Site
                 If NewUser().GetAsync("home.aspx").Result.IsSuccessStatusCode Then Exit Do
             Catch ex As AggregateException When Now < deadline
             End Try
-        Loop
+        Loop Until Now > deadline
     End Sub
 
     ' A browser with no cookies yet, keeping those it gets, that does not follow redirects.
