@@ -12,8 +12,10 @@ Public Class SiteTests
         Me.site = site
     End Sub
 
-    Private Function UserSession(saved As Net.Http.HttpResponseMessage) As String
-        Return Text.RegularExpressions.Regex.Match(String.Join(";", saved.Headers.GetValues("Set-Cookie")), "UserSession=(\w+)").Groups(1).Value
+    ' The status file named by the UserSession cookie that a save sets.
+    Private Function StatusFile(saved As Net.Http.HttpResponseMessage) As String
+        Dim userSession = Text.RegularExpressions.Regex.Match(String.Join(";", saved.Headers.GetValues("Set-Cookie")), "UserSession=(\w+)").Groups(1).Value
+        Return Path.Combine(site.Root, "src", "fileStore", userSession & ".xml")
     End Function
 
     <Fact>
@@ -36,7 +38,7 @@ Public Class SiteTests
         Dim saved = site.Save(user, name, "On leave", "Monday")
         Assert.Equal(HttpStatusCode.Found, saved.StatusCode)
         Assert.EndsWith("home.aspx", saved.Headers.Location.ToString())
-        Dim status = XDocument.Load(Path.Combine(site.Root, "src", "fileStore", UserSession(saved) & ".xml")).Root
+        Dim status = XDocument.Load(StatusFile(saved)).Root
         Assert.Equal(name, status.Element("TextBoxName").Value)
         Assert.Equal("On leave", status.Element("DropDownListCurrently").Value)
         Assert.Equal("Monday", status.Element("TextBoxBack").Value)
@@ -53,7 +55,7 @@ Public Class SiteTests
     <Fact>
     Public Sub SavingAgainRewritesTheSameFile()
         Dim user = site.NewUser()
-        Dim file = Path.Combine(site.Root, "src", "fileStore", UserSession(site.Save(user, "Bo", "On leave", "Monday")) & ".xml")
+        Dim file = StatusFile(site.Save(user, "Bo", "On leave", "Monday"))
         Dim name = "Bo " & Guid.NewGuid().ToString("N")
         site.Save(user, name, "Working from home", "")
         Assert.Equal(name, XDocument.Load(file).Root.Element("TextBoxName").Value)
