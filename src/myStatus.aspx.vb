@@ -35,7 +35,7 @@ Public Class myStatus
         'Read cookie on client
         Dim userSession As String
         If Not IsNothing(Request.Cookies("UserSession")) Then
-            userSession = Request.Cookies("UserSession").Value
+            userSession = Path.GetFileName(Request.Cookies("UserSession").Value)
         End If
         'If there is a cookie file then deserialize
         If Not (userSession = "") Then
@@ -45,27 +45,31 @@ Public Class myStatus
             reader.XmlResolver = Nothing
             Dim elementName As String
 
-            While reader.Read()
-                Select Case reader.NodeType
-                    Case XmlNodeType.Element
-                        elementName = reader.Name
-                        Select Case elementName
-                            Case "TextBoxName"
-                                TextBoxName.Text = reader.ReadString()
-                            Case "TextBoxBack"
-                                TextBoxBack.Text = reader.ReadString()
-                            Case "TextBoxReach"
-                                TextBoxReach.Text = reader.ReadString()
-                            Case "DropDownListCurrently"
-                                DropDownListCurrently.Items.FindByValue(reader.ReadString()).Selected() = True
-                            Case "TextBoxEmergency"
-                                TextBoxEmergency.Text = reader.ReadString()
-                            Case "LastUpdated"
-                                LastUpdatedLabel.Text = reader.ReadString()
-                        End Select
-                End Select
-            End While
-            reader.Close()
+            Try
+                While reader.Read()
+                    Select Case reader.NodeType
+                        Case XmlNodeType.Element
+                            elementName = reader.Name
+                            Select Case elementName
+                                Case "TextBoxName"
+                                    TextBoxName.Text = reader.ReadString()
+                                Case "TextBoxBack"
+                                    TextBoxBack.Text = reader.ReadString()
+                                Case "TextBoxReach"
+                                    TextBoxReach.Text = reader.ReadString()
+                                Case "DropDownListCurrently"
+                                    Dim item As System.Web.UI.WebControls.ListItem = DropDownListCurrently.Items.FindByValue(reader.ReadString())
+                                    If Not IsNothing(item) Then item.Selected() = True
+                                Case "TextBoxEmergency"
+                                    TextBoxEmergency.Text = reader.ReadString()
+                                Case "LastUpdated"
+                                    LastUpdatedLabel.Text = reader.ReadString()
+                            End Select
+                    End Select
+                End While
+            Finally
+                reader.Close()
+            End Try
         Else
             LastUpdatedLabel.Text = ""
         End If
@@ -76,7 +80,7 @@ Public Class myStatus
         'Check for UserSession
         Dim userSession As String
         If Not IsNothing(Request.Cookies("UserSession")) Then
-            userSession = Request.Cookies("UserSession").Value.ToString()
+            userSession = Path.GetFileName(Request.Cookies("UserSession").Value.ToString())
         End If
         'If no current cookie
         If userSession = "" Then
@@ -89,22 +93,24 @@ Public Class myStatus
 
         ' Open a Stream and write the posted form values to the file.
         Dim writer As XmlTextWriter = New XmlTextWriter(Request.PhysicalApplicationPath + "\fileStore\" + userSession + ".xml", Nothing)
-        writer.WriteStartElement("Status")
-        ' Write the property values to the document as attributes.
-        writer.WriteAttributeString("UserSession", userSession)
-        ' Write the property values to the document as elements.
-        writer.WriteElementString("TextBoxName", Request.Form("TextBoxName").ToString())
-        writer.WriteElementString("TextBoxBack", Request.Form("TextBoxBack").ToString())
-        writer.WriteElementString("TextBoxReach", Request.Form("TextBoxReach").ToString())
-        writer.WriteElementString("DropDownListCurrently", Request.Form("DropDownListCurrently").ToString())
-        writer.WriteElementString("TextBoxEmergency", Request.Form("TextBoxEmergency").ToString())
-        ' And a last updated element
-        writer.WriteElementString("LastUpdated", Now.ToString())
-        ' End the XML document.
-        writer.WriteEndElement()
-
-        ' Close the XmlTextWriter object.
-        writer.Close()
+        Try
+            writer.WriteStartElement("Status")
+            ' Write the property values to the document as attributes.
+            writer.WriteAttributeString("UserSession", userSession)
+            ' Write the property values to the document as elements.
+            writer.WriteElementString("TextBoxName", Request.Form("TextBoxName").ToString())
+            writer.WriteElementString("TextBoxBack", Request.Form("TextBoxBack").ToString())
+            writer.WriteElementString("TextBoxReach", Request.Form("TextBoxReach").ToString())
+            writer.WriteElementString("DropDownListCurrently", Request.Form("DropDownListCurrently").ToString())
+            writer.WriteElementString("TextBoxEmergency", Request.Form("TextBoxEmergency").ToString())
+            ' And a last updated element
+            writer.WriteElementString("LastUpdated", Now.ToString())
+            ' End the XML document.
+            writer.WriteEndElement()
+        Finally
+            ' Close the XmlTextWriter object.
+            writer.Close()
+        End Try
         'Jump to Home page
         Response.Redirect("home.aspx")
     End Sub

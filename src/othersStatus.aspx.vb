@@ -23,7 +23,7 @@ Public Class othersStatus
         'Read cookie on client
         Dim userSession As String
         If Not IsNothing(Request.Cookies("UserSession")) Then
-            userSession = Request.Cookies("UserSession").Value
+            userSession = Path.GetFileName(Request.Cookies("UserSession").Value)
         End If
         'One row for each colleague's file, read the way myStatus reads its own
         Dim table As String = "<table>"
@@ -34,12 +34,15 @@ Public Class othersStatus
                 reader.WhitespaceHandling = WhitespaceHandling.None
                 reader.XmlResolver = Nothing
                 Dim values As New Hashtable
-                While reader.Read()
-                    If reader.NodeType = XmlNodeType.Element And reader.Name <> "Status" Then
-                        values(reader.Name) = reader.ReadString()
-                    End If
-                End While
-                reader.Close()
+                Try
+                    While reader.Read()
+                        If reader.NodeType = XmlNodeType.Element And reader.Name <> "Status" Then
+                            values(reader.Name) = reader.ReadString()
+                        End If
+                    End While
+                Finally
+                    reader.Close()
+                End Try
                 table += "<tr>"
                 Dim elementName As String
                 For Each elementName In New String() {"TextBoxName", "DropDownListCurrently", "TextBoxBack", "TextBoxReach", "TextBoxEmergency", "LastUpdated"}

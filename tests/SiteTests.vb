@@ -65,6 +65,12 @@ Public Class SiteTests
         Assert.Equal(name, Site.Field(page, "TextBoxName"))
         Assert.Equal("ext " & name, Site.Field(page, "TextBoxReach"))
         Assert.Contains("selected=""selected"" value=""Working from home""", page)
+
+        ' A cookie that holds a folder still names the file in the file store.
+        Dim inFolder As New Net.Http.HttpClient With {.BaseAddress = New Uri("http://127.0.0.1:8190/")}
+        inFolder.DefaultRequestHeaders.Add("Cookie", "UserSession=team/" & Path.GetFileNameWithoutExtension(file))
+        site.Save(inFolder, "Bo in a team", "In the office", "")
+        Assert.Equal("Bo in a team", XDocument.Load(file).Root.Element("TextBoxName").Value)
     End Sub
 
     <Fact>
