@@ -43,14 +43,12 @@ Public Class myStatus
 
             reader.WhitespaceHandling = WhitespaceHandling.None
             reader.XmlResolver = Nothing
-            Dim elementName As String
 
             Try
                 While reader.Read()
                     Select Case reader.NodeType
                         Case XmlNodeType.Element
-                            elementName = reader.Name
-                            Select Case elementName
+                            Select Case reader.Name
                                 Case "TextBoxName"
                                     TextBoxName.Text = reader.ReadString()
                                 Case "TextBoxBack"
@@ -59,7 +57,7 @@ Public Class myStatus
                                     TextBoxReach.Text = reader.ReadString()
                                 Case "DropDownListCurrently"
                                     Dim item As System.Web.UI.WebControls.ListItem = DropDownListCurrently.Items.FindByValue(reader.ReadString())
-                                    If Not IsNothing(item) Then item.Selected() = True
+                                    If Not IsNothing(item) Then item.Selected = True
                                 Case "TextBoxEmergency"
                                     TextBoxEmergency.Text = reader.ReadString()
                                 Case "LastUpdated"
